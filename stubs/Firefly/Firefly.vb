@@ -26,7 +26,7 @@ Public Module FileNameHandling
     ''' <summary>In the mask, * stands for any run of characters and ? for one; case is ignored.</summary>
     Public Function IsMatchFileMask(ByVal FileName As String, ByVal Mask As String) As Boolean
         Dim Pattern = "^" & Regex.Escape(Mask).Replace("\*", ".*").Replace("\?", ".") & "$"
-        Return Regex.IsMatch(FileName, Pattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        Return Regex.IsMatch(FileName, Pattern, RegexOptions.IgnoreCase)
     End Function
 End Module
 
