@@ -15,7 +15,7 @@ Public Module Main
             Dim dn As String = FileNameHandling.GetFileDirectory(fp)
             Dim fn As String = FileNameHandling.GetFileName(fp)
             If FileNameHandling.IsMatchFileMask(fn, "*.xml") Then
-                Dim tfp2 As String = FileNameHandling.GetPath(dn, FileNameHandling.GetMainFileName(fn) + ".txt")
+                Dim tfp As String = FileNameHandling.GetPath(dn, FileNameHandling.GetMainFileName(fn) + ".txt")
                 Dim txt_xml As String = Txt.ReadFile(fp)
                 Dim xe As XDocument = XDocument.Parse(txt_xml)
                 Dim lst_path As New List(Of String)
@@ -38,16 +38,16 @@ Public Module Main
                     lst_id.Add(id)
                     lst_content.Add(content)
                 Next
-                Agemo.WriteFile(FileNameHandling.ChangeExtension(tfp2, "path"), TextEncoding.UTF16, lst_path)
-                Agemo.WriteFile(FileNameHandling.ChangeExtension(tfp2, "idx"), TextEncoding.UTF16, lst_id)
-                Agemo.WriteFile(tfp2, TextEncoding.UTF16, lst_content)
+                Agemo.WriteFile(FileNameHandling.ChangeExtension(tfp, "path"), TextEncoding.UTF16, lst_path)
+                Agemo.WriteFile(FileNameHandling.ChangeExtension(tfp, "idx"), TextEncoding.UTF16, lst_id)
+                Agemo.WriteFile(tfp, TextEncoding.UTF16, lst_content)
             ElseIf FileNameHandling.IsMatchFileMask(fn, "*.txt") Then
-                Dim mnfn As String = FileNameHandling.GetPath(dn, FileNameHandling.GetMainFileName(fn) + ".txt")
+                Dim tfp As String = FileNameHandling.GetPath(dn, FileNameHandling.GetMainFileName(fn) + ".txt")
                 Dim xfp As String = FileNameHandling.GetPath(dn, FileNameHandling.GetMainFileName(fn) + ".xml")
                 Dim txt_xml As String = Txt.ReadFile(xfp)
                 Dim xe As XDocument = XDocument.Parse(txt_xml)
-                Dim arr_idx As String() = Agemo.ReadFile(FileNameHandling.ChangeExtension(mnfn, "idx"))
-                Dim arr_content As String() = Agemo.ReadFile(mnfn)
+                Dim arr_idx As String() = Agemo.ReadFile(FileNameHandling.ChangeExtension(tfp, "idx"))
+                Dim arr_content As String() = Agemo.ReadFile(tfp)
                 ' IDs and texts are paired by line position, so both files must have the same
                 ' number of entries.
                 If arr_idx.Count <> arr_content.Count Then Throw New InvalidDataException
