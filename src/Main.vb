@@ -21,7 +21,7 @@ Public Module Main
                 Dim lst_path As New List(Of String)
                 Dim lst_id As New List(Of String)
                 Dim lst_content As New List(Of String)
-                For Each x As XElement In (From x2 In xe.Descendants(KeyName)).ToArray
+                For Each x As XElement In xe.Descendants(KeyName).ToArray
                     Dim path As String = String.Join("/", (From x2 In x.Ancestors.Reverse
                                                            Where Not x2.Attribute("name") Is Nothing
                                                            Select x2.Attribute("name").Value).ToArray)
@@ -54,7 +54,7 @@ Public Module Main
                 ' ToDictionary throws if the idx file lists the same ID twice, so IDs must be
                 ' unique.
                 Dim dct As Dictionary(Of String, String) = arr_idx.Select(Function(x, i) New With {.Key = x, .Value = arr_content(i)}).ToDictionary(Function(x2) x2.Key, Function(x2) x2.Value)
-                For Each x In (From x2 In xe.Descendants(KeyName)).ToArray
+                For Each x In xe.Descendants(KeyName).ToArray
                     Dim id As String = x.Attribute("ID").Value
                     ' Every Key in the XML needs an entry in the text file, or this lookup throws.
                     Dim content As String = dct(id)
